@@ -81,13 +81,13 @@ Module PublicModule
     End Sub
 
     Friend Sub Wait(ByVal nSeconds As Single)
-        Dim starttime As Single
+        Dim starttime As Double
 
         If nSeconds < 0 Then
             Exit Sub
         End If
 
-        starttime = CSng(DateAndTime.Timer)
+        starttime = DateAndTime.Timer
         ' A zero or tiny value ends at once because the first check already fails.
         Do While DateAndTime.Timer - starttime < nSeconds
             ' Queued window messages are handled here, so the interface stays responsive during

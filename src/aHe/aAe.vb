@@ -8,8 +8,8 @@ Namespace aHe
 		<MethodImpl(MethodImplOptions.NoInlining)> _
 		Public Shared Function Create(ByVal arg1 As Boolean, ByVal arg2 As Boolean, ByVal arg3 As Boolean, ByVal arg4 As Boolean, ByVal arg5 As Boolean, ByVal arg6 As Boolean) As String
 			Dim result As String
-			' HWe serializes every Create call.
-			SyncLock aye.aWe.HWe
+			' HWeLock serializes every Create call.
+			SyncLock aye.aWe.HWeLock
 				' arg2 goes fourth and arg3, arg4 move up one place. Keep this mapping if either
 				' signature changes. A non-String result throws InvalidCastException.
 				result = DirectCast(InvokeCreate(arg1, arg3, arg4, arg2, arg5, arg6), String)

@@ -71,7 +71,7 @@ Partial Friend Class aWe
                 Array.Copy(challenge, 0, request, 9, 8)
                 Array.Copy(kTe.ToByteArray, 0, request, 17, 16)
                 Array.Copy(kNe, 0, request, 33, kNe.Length)
-                Dim client As New ate(kge)
+                Dim client As New ateClient(kge)
                 Dim response() As Byte = client.VVe(request)
                 If Not response Is Nothing Then
                     If response.Length >= 8 Then
@@ -345,7 +345,7 @@ Partial Friend Class aWe
                                 Dim s As String = licenseInfo.V4e
                                 ' ToString uses the current culture for both the date and the
                                 ' time.
-                                s = s.Replace(aUe.Hze, licenseInfo.Voe.ToString)
+                                s = s.Replace(aUe.HzeDate, licenseInfo.Voe.ToString)
                                 s = s.Replace(aUe.Ble, System.DateTime.Now.ToString)
                                 If licenseInfo.VYe Then
                                     ade.kYe = New Timer(AddressOf New ade().kwe, Nothing, 90000, 30000)

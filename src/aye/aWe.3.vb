@@ -64,7 +64,7 @@ Namespace aye
 		''' moving one field shifts every later offset.
 		''' </summary>
 		<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Ansi)> _
-		Friend Structure aFe
+		Friend Structure aFeBlock
 			Public Data As IntPtr
 			Public Md5 As aWe.aRe
 			Public Md5Copy As aWe.aRe
@@ -103,7 +103,7 @@ Namespace aye
 			''' <summary>
 			''' A Boolean field marshals as a 4-byte Win32 BOOL by default.
 			''' </summary>
-			Public Md5OrderNo As aWe.aFe, Md5RegnoBinder As aWe.aFe, Md5AppVersion As aWe.aFe, bTrialValue As Boolean, Md5PluginInfo As aWe.aFe, Md5OrderNoBinaries As aWe.aFe, nSplitStart As Integer, nSplitEnd As Integer
+			Public Md5OrderNo As aWe.aFeBlock, Md5RegnoBinder As aWe.aFeBlock, Md5AppVersion As aWe.aFeBlock, bTrialValue As Boolean, Md5PluginInfo As aWe.aFeBlock, Md5OrderNoBinaries As aWe.aFeBlock, nSplitStart As Integer, nSplitEnd As Integer
 		End Structure
 	End Class
 End Namespace

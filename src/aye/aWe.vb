@@ -15,8 +15,8 @@ Partial Friend Class aWe
 #Region "Private Member Variables"
     Private Const XEe As UInteger = 1073741824UI
     Private Const XQe As UInteger = 2147483648UI
-    Friend Shared HWe As Object ' lock object
-    Friend Shared HLe As String
+    Friend Shared ReadOnly HWeLock As New Object() ' lock object (was HWe, one name in VB with the file name Hwe)
+    Friend Shared HLe As String = String.Empty
     Private Shared HCe As String        ' Holds cached path
     Friend Shared machineId As String
     Friend Shared HYe As String
@@ -101,7 +101,7 @@ Partial Friend Class aWe
         ' and 200 give "7200-". A disabled part hashes the result built so far, so every later
         ' part depends on the earlier ones. The order of the six steps, the byte indices and the
         ' encodings all fix the output for a given machine.
-        SyncLock HWe
+        SyncLock HWeLock
             Dim result As String = ""
             Dim hasher As MD5 = New MD5CryptoServiceProvider()
             If usePart1 Then
@@ -183,7 +183,7 @@ Partial Friend Class aWe
     Friend Shared Function O2e(ByVal usePart2 As Boolean, ByVal usePart3 As Boolean, ByVal usePart4 As Boolean, ByVal usePart5 As Boolean, ByVal usePart1 As Boolean, ByVal usePart6 As Boolean) As String
         ' This has the same shape as Oqe, but its sources and encodings differ per part. The same
         ' flags therefore give a different identifier here than in Oqe or Oye.
-        Monitor.Enter(HWe)
+        Monitor.Enter(HWeLock)
         Try
             Dim result As String = ""
             Dim hasher As MD5 = New MD5CryptoServiceProvider()
@@ -241,7 +241,7 @@ Partial Friend Class aWe
             End If
             Return result
         Finally
-            Monitor.[Exit](HWe)
+            Monitor.[Exit](HWeLock)
         End Try
     End Function
 
@@ -249,7 +249,7 @@ Partial Friend Class aWe
     Friend Shared Function Oye(ByVal usePart2 As Boolean, ByVal usePart3 As Boolean, ByVal usePart4 As Boolean, ByVal usePart5 As Boolean, ByVal usePart1 As Boolean, ByVal usePart6 As Boolean) As String
         ' This differs from O2e in its sources for parts 3 to 5 and in which steps use
         ' Encoding.Unicode or KF8e().
-        Monitor.Enter(HWe)
+        Monitor.Enter(HWeLock)
         Try
             Dim result As String = ""
             Dim hasher As MD5 = New MD5CryptoServiceProvider()
@@ -307,7 +307,7 @@ Partial Friend Class aWe
             End If
             Return result
         Finally
-            Monitor.[Exit](HWe)
+            Monitor.[Exit](HWeLock)
         End Try
     End Function
 
@@ -399,13 +399,13 @@ Partial Friend Class aWe
         End Try
     End Function
 
-    Friend Shared Function O8e(ByVal keyText As String) As ahe
-        Dim result As New ahe()
+    Friend Shared Function O8e(ByVal keyText As String) As wizRSA
+        Dim result As New wizRSA()
         KFQe(result, keyText)
         Return result
     End Function
 
-    Friend Shared Function OJe(ByVal provider As ahe, ByVal data As Byte(), ByVal signature As Byte()) As Boolean
+    Friend Shared Function OJe(ByVal provider As wizRSA, ByVal data As Byte(), ByVal signature As Byte()) As Boolean
         ' The signature verifies only if it was made over a SHA1 hash of data.
         Return KFve(provider, data, HashAlgorithm.Create("SHA1"), signature)
     End Function

@@ -8,7 +8,7 @@ Module mYe
     ''' </summary>
     Friend aoo As New minoFen.dcTemplateInfo
     Friend aop As New minoFen.dcTemplateInfo
-    Friend aoq As New mPe.m9e
+    Friend Instance As New mPe.m9e
     Friend aor As New minoFen.dzCommandAutoCompleteInfo
 
 #End Region

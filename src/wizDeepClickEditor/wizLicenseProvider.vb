@@ -25,11 +25,11 @@ Imports System.Xml
 
 #End Region
 
-Namespace wizDeepClickEditor
+Namespace aye
 
 #Region "LicenseProvider Class"
 
-    Partial Friend Class wizLicenseProvider
+    Partial Friend Class aWe
         Inherits LicenseProvider
 
 #Region "Classes"
@@ -420,9 +420,10 @@ Namespace wizDeepClickEditor
             ' Members
             Const PROV_RSA_FULL As Integer = 1
             Const PROV_RSA_SIG As Integer = 2
-            ' Static byte arrays to hold the ASN.1 padding for the MD hashes and for SHA-1
-            Shared rgbPKCS1_MD_PADDING() As Byte
-            Shared rgbPKCS1_SHA1_PADDING() As Byte
+            ' Static byte arrays to hold the ASN.1 padding (DigestInfo prefix) for the MD hashes and for
+            ' SHA-1; byte 13 of the MD one, the algorithm number, is 0 here and set per hash.
+            Shared rgbPKCS1_MD_PADDING() As Byte = {&H30, &H20, &H30, &HC, &H6, &H8, &H2A, &H86, &H48, &H86, &HF7, &HD, &H2, 0, &H5, &H0, &H4, &H10}
+            Shared rgbPKCS1_SHA1_PADDING() As Byte = {&H30, &H21, &H30, &H9, &H6, &H5, &H2B, &HE, &H3, &H2, &H1A, &H5, &H0, &H4, &H14}
             ' The size of the key we will use, in bytes
             Private KeySizeValue As Integer
             ' Key information is held in the following 8 big integer values

@@ -4,6 +4,11 @@ Namespace wizDeepClickEditor.ButtonEditCell
     Public Class ButtonEditCellRenderer
         Inherits GridTextBoxCellRenderer
 
+        Public Sub New(ByVal grid As GridControlBase, ByVal cellModel As GridCellModelBase)
+            MyBase.New(grid, cellModel)
+            AddButton(New ButtonEditCellButton(Me))
+        End Sub
+
         ''' Calculates the placement and sizes of various rectangles within the cell.
         ''' The row index of the affected cell.
         ''' The column index of the affected cell.
