@@ -1,7 +1,7 @@
 ' Stand-in for the Syncfusion Essential Grid (Syncfusion.Windows.Forms.Grid, a paid library): a plain
 ' grid that keeps one style per cell, paints header and cell texts, lays out and draws cells of a
 ' registered cell model through its renderer and buttons, raises CellClick and CellButtonClicked,
-' keeps the current cell, inserts and removes rows and reports selected rows. Designer-only
+' keeps the current cell, edits a clicked cell's text in place, inserts and removes rows and reports selected rows. Designer-only
 ' types and properties only hold their values.
 Imports System.ComponentModel
 Imports System.Drawing.Text
@@ -421,6 +421,8 @@ Namespace Syncfusion.Windows.Forms.Grid
         Friend hoverCell, pressedCell As Point
         Friend hoverButton, pressedButton As GridCellButton
         Private downCell As Point
+        Private editor As Control
+        Private editCell As Point
 
         Public ReadOnly Property Model As GridModel
         Public ReadOnly Property Rows As GridModelRowOperations
@@ -503,6 +505,7 @@ Namespace Syncfusion.Windows.Forms.Grid
         End Function
 
         Friend Sub RowsChanged()
+            EndEdit()
             Selections.SelectedRows.Clear()
             Invalidate()
         End Sub
@@ -616,7 +619,47 @@ Namespace Syncfusion.Windows.Forms.Grid
             RaiseEvent CellClick(Me, New GridCellClickEventArgs(cell.Y, cell.X))
             If button IsNot Nothing AndAlso button Is HitButton(cell, e.Location) Then
                 RaiseEvent CellButtonClicked(Me, New GridCellButtonClickedEventArgs(cell.Y, cell.X, button))
+            ElseIf button Is Nothing AndAlso cell.X > 0 AndAlso cell.Y > 0 AndAlso Item(cell.Y, cell.X).Enabled Then
+                BeginEdit(cell)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' In-place editing: a text box over the clicked cell's text area, or a drop-down for a cell
+        ''' with a choice list; leaving it (or Enter) puts its text back into the cell's style.
+        ''' </summary>
+        Private Sub BeginEdit(ByVal cell As Point)
+            EndEdit()
+            Dim style As GridStyleInfo = Item(cell.Y, cell.X)
+            Dim rect As Rectangle = CellRect(cell.Y, cell.X)
+            Dim m As GridCellModelBase = Nothing
+            If CellModels.TryGetValue(style.CellType, m) Then rect = m.GetRenderer().PerformLayout(cell.Y, cell.X, style, rect)
+            If style.ChoiceList IsNot Nothing Then
+                Dim combo As New ComboBox()
+                For Each choice As String In style.ChoiceList
+                    combo.Items.Add(choice)
+                Next
+                editor = combo
+            Else
+                editor = New TextBox()
+            End If
+            editCell = cell
+            editor.Text = style.Text
+            editor.Bounds = rect
+            AddHandler editor.Leave, Sub() EndEdit()
+            AddHandler editor.KeyDown, Sub(sender As Object, k As KeyEventArgs) If k.KeyCode = Keys.Enter Then EndEdit()
+            Controls.Add(editor)
+            editor.Focus()
+        End Sub
+
+        Private Sub EndEdit()
+            If editor Is Nothing Then Return
+            Dim done As Control = editor
+            editor = Nothing
+            If editCell.Y <= RowCount Then Item(editCell.Y, editCell.X).Text = done.Text
+            Controls.Remove(done)
+            done.Dispose()
+            Invalidate()
         End Sub
 
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)

@@ -56,7 +56,7 @@ Namespace wizDeepClickEditor
 
             Dim sXml As String = Me.WidgetEditor.WidgetInfos.ToXML()
             If widgetInfoFile <> "" Then
-                File.WriteAllText(widgetInfoFile, sXml)
+                File.WriteAllText(widgetInfoFile, sXml, System.Text.Encoding.Unicode)
             Else
                 Console.Out.WriteLine(sXml)
             End If
