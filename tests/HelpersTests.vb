@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Threading
 Imports O2S.Components.PDFView4NET
 Imports O2S.Components.PDFView4NET.Annotations
@@ -9,25 +8,7 @@ Imports minoFen
 Public Class HelpersTests
 
     Private Shared Function Text(ByVal name As String) As String
-        Return New System.Resources.ResourceManager("Resources", GetType(mFe.mYe).Assembly).GetString(name)
-    End Function
-
-    ' MsgBox blocks: a WinForms timer closes each message box (Mono's MessageBoxForm) shown while
-    ' the action runs and notes "caption|message".
-    Private Shared Function CloseDialogs(ByVal action As Action) As List(Of String)
-        Dim seen As New List(Of String)
-        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name = "MessageBoxForm").ToList()
-                                           Dim field = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                           seen.Add(f.Text & "|" & CStr(field?.GetValue(f)))
-                                           f.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
-            action()
-        End Using
-        Return seen
+        Return My.Resources.Resources.ResourceManager.GetString(name)
     End Function
 
     Private Shared Function Names(ByVal nodes As TreeNodeCollection) As String()
@@ -222,7 +203,12 @@ Public Class HelpersTests
         Dim file = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, program)
         IO.File.Move(file, file & ".aside")
         Try
-            Assert.EndsWith("|" & Text(message), Assert.Single(CloseDialogs(Sub() Run(program, False))))
+            Dim shown As String = Nothing
+            Assert.Single(WidgetEditorTests.ClosingBoxes(Sub() Run(program, False), Sub(f)
+                                                                                         shown = CStr(WidgetEditorTests.Hidden(f, "msgbox_text"))
+                                                                                         f.Close()
+                                                                                     End Sub))
+            Assert.Equal(Text(message), shown)
         Finally
             IO.File.Move(file & ".aside", file)
         End Try

@@ -85,7 +85,7 @@ Public Class WidgetEditorTests
         Return ed.tvWidgetControls.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).ToList()
     End Function
 
-    Private Shared Function Hidden(ByVal target As Object, ByVal name As String) As Object
+    Friend Shared Function Hidden(ByVal target As Object, ByVal name As String) As Object
         Dim t As Type = target.GetType()
         While t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic) Is Nothing
             t = t.BaseType
@@ -114,7 +114,7 @@ Public Class WidgetEditorTests
 
     ' Runs action while a timer answers every modal box it opens (closes it, or onBox does);
     ' returns the boxes' captions.
-    Private Shared Function ClosingBoxes(ByVal action As Action, Optional ByVal onBox As Action(Of Form) = Nothing) As List(Of String)
+    Friend Shared Function ClosingBoxes(ByVal action As Action, Optional ByVal onBox As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New List(Of String), handled As New HashSet(Of Form)
         Using tmr As New Timer With {.Interval = 200}
             AddHandler tmr.Tick, Sub()

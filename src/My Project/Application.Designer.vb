@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Namespace My
     ' The application framework starts the program and opens the main form.
     Partial Friend Class MyApplication

@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 Namespace My.Resources
     ''' <summary>
     '''   A strongly typed resource class for looking up the texts of Resources.resx.

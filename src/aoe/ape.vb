@@ -1,10 +1,10 @@
 Namespace aoe
 Friend NotInheritable Class ape
-    Private Shared ReadOnly current As New Lazy(Of a5e.aDe)(Function() New a5e.aDe())
+    Private Shared ReadOnly current As New a5e.aDe()
 
-    ' The one current licence, made on first use.
+    ' The one current licence.
     Friend Shared Function Epe() As a5e.aDe
-        Return current.Value
+        Return current
     End Function
 
     ' Runs the check again (after the floating licence server timed out).
