@@ -48,6 +48,7 @@ Module PublicModule
         Else
             MsgBox(My.Resources.MSG_RelatedAppNotStarted, MsgBoxStyle.Information, Nothing)
         End If
+        oDocZoomConfigEditorProcess.Dispose()
     End Sub
 
     Friend Sub RunDocZoomInstaller(ByVal cDocZoomInstallerExeFullPath As String, ByVal cDocZoomConfigFullPath As String, ByVal bWaitForProcessEnds As Boolean)
@@ -78,6 +79,7 @@ Module PublicModule
         Else
             MsgBox(My.Resources.MSG_RelatedAppNotStarted, MsgBoxStyle.Information, Nothing)
         End If
+        oDocZoomConfigEditorProcess.Dispose()
     End Sub
 
     Friend Sub Wait(ByVal nSeconds As Single)

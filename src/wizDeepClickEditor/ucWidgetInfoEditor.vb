@@ -704,10 +704,10 @@ Partial Class ucWidgetInfoEditor
                     gridParams(e.RowIndex, e.ColIndex).Text = FileDialog.FileName
                 End If
             ElseIf FileDialog.ShowDialog() = DialogResult.OK Then
-                If FileDialog.FileName.ToLower.StartsWith(sBasePath.ToLower) Then
+                If FileDialog.FileName.ToLower.StartsWith(sBasePath.TrimEnd(Path.DirectorySeparatorChar).ToLower & Path.DirectorySeparatorChar) Then
                     ' Files inside the base folder are stored relative with forward slashes; for
                     ' example base C:\Contents and file C:\Contents\img\a.png give "/img/a.png".
-                    ' The prefix test ignores case.
+                    ' The prefix test ignores case and ends at a separator, so C:\Contents2 is outside.
                     gridParams(e.RowIndex, e.ColIndex).Text = FileDialog.FileName.Substring(sBasePath.Length).Replace(CStr(Path.DirectorySeparatorChar), "/")
                 ElseIf m2e.mge.IsNetworkPath(FileDialog.FileName) Then
                     gridParams(e.RowIndex, e.ColIndex).Text = FileDialog.FileName
@@ -822,6 +822,7 @@ Partial Class ucWidgetInfoEditor
                     .WindowStyle = ProcessWindowStyle.Normal
                 End With
                 oWidgetEditor.Start()
+                oWidgetEditor.Dispose()
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
@@ -892,6 +893,7 @@ Partial Class ucWidgetInfoEditor
                     .WindowStyle = ProcessWindowStyle.Normal
                 End With
                 oProcess.Start()
+                oProcess.Dispose()
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)

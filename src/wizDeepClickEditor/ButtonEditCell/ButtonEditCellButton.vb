@@ -208,7 +208,6 @@ Namespace wizDeepClickEditor.ButtonEditCell
                         ' starts one pixel up and left.
                         g.FillRectangle(brush, New Rectangle(Bounds.X + 1, Bounds.Y + 1, Bounds.Width, Bounds.Height))
                         GridUtil.Draw3dFrame(g, outerRect.Left - 1, outerRect.Top - 1, outerRect.Right, outerRect.Bottom, 1, colorLight, colorDark)
-                        brush.Dispose()
                     Else
                         g.FillRectangle(brush, Bounds)
                         ' This compares the whole state value. Flat alone gets a thin border,
@@ -221,6 +220,7 @@ Namespace wizDeepClickEditor.ButtonEditCell
                     End If
                 End If
             End If
+            brush.Dispose()
 
             Dim buttonText As String = BEStyle.ButtonEditInfo.Text
             ' With no text, the face ends after the back color.
@@ -342,6 +342,10 @@ Namespace wizDeepClickEditor.ButtonEditCell
             format.SetMeasurableCharacterRanges(ranges)
             regions = g.MeasureCharacterRanges(text, font, layoutRect, format)
             layoutRect = regions(0).GetBounds(g)
+            For Each oRegion As Region In regions
+                oRegion.Dispose()
+            Next
+            format.Dispose()
             ' One pixel is added to the right edge and the sum is rounded to an integer. For
             ' example, a right edge of 41.3 gives 42.
             Return CInt(layoutRect.Right + 1.0F)
