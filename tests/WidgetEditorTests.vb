@@ -227,7 +227,7 @@ Public Class WidgetEditorTests
     End Sub
 
     ' CheckWidgetSelection refuses no widget, and a changed widget not applied: OK shows a message
-    ' and writes nothing; after Apply the same OK goes through.
+    ' and writes nothing; after Apply the same OK goes through. Cancel closes and writes nothing.
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
@@ -250,6 +250,10 @@ Public Class WidgetEditorTests
             ed.btnApplyToParamGrid.PerformClick()
             form.btnOK.PerformClick()
             Assert.Equal("Demo.Clock", dzWidgetInfo.LoadFromXML(File.ReadAllText(infoFile)).FullClassName)
+        Else
+            form.btnCancel.PerformClick()
+            Assert.False(form.Visible)
+            Assert.Equal(before, File.ReadAllText(infoFile))
         End If
     End Sub
 

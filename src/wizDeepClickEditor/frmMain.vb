@@ -63,5 +63,9 @@ Namespace wizDeepClickEditor
             Me.DialogResult = DialogResult.OK
             Me.Close()
         End Sub
+
+        Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
+            Me.Close()
+        End Sub
     End Class
 End Namespace
