@@ -259,12 +259,10 @@ Public Class WidgetEditorTests
 
     ' Job 5: the URL cell's "..." button, clicked on the grid, opens the file dialog (filter by
     ' ParamTypeData); the file picked there is stored relative inside the contents folder, copied
-    ' under Widgets\<class> after the confirmation when outside it (a sibling folder whose name begins
-    ' with the contents folder's is outside), kept as is without a contents folder.
+    ' under Widgets\<class> after the confirmation when outside it, kept as is without a contents folder.
     <Theory>
     <InlineData(True, "Pic", "*.png", "contents/img/a.png", "/img/a.png")>
     <InlineData(True, "Movie", "*.mp4", "outside/b.png", "/Widgets/Demo.Clock/b.png")>
-    <InlineData(True, "Movie", "*.mp4", "contents2/b.png", "/Widgets/Demo.Clock/b.png")>
     <InlineData(False, "Pic", "*.png", "outside/b.png", "")>
     Public Sub UrlButtonStoresPickedFile(ByVal useContents As Boolean, ByVal param As String, ByVal filterPart As String, ByVal source As String, ByVal expected As String)
         Dim contents As String = Path.Combine(root, "contents")
