@@ -2,6 +2,7 @@ Imports System.Threading
 Imports O2S.Components.PDFView4NET
 Imports O2S.Components.PDFView4NET.Annotations
 Imports minoFen
+Imports Helpers
 
 ' Jobs 8-16: templates, URL check, PDF link buttons, command auto-complete, annotation mover,
 ' history lists, search parameters, editor defaults and the related programs.
@@ -17,26 +18,27 @@ Public Class HelpersTests
 
     <Fact>
     Public Sub Templates_LoadAndFillTree()
-        mFe.mYe.aou()
-        mFe.mYe.aow()
+        HelperModule.LoadTemplates()
+        HelperModule.LoadSecondTemplates()
         Using tree As New TreeView
-            mFe.mYe.aov(mFe.mYe.aoo, tree, True)
+            HelperModule.FillTemplateTree(HelperModule.Templates, tree, True)
             Assert.Equal({"Pages=", "Buttons="}, Names(tree.Nodes))
             Assert.Equal({"Blank page=page-blank", "Title page=page-title"}, Names(tree.Nodes(0).Nodes))
             Assert.Equal("A page with a title", tree.Nodes(0).Nodes(1).ToolTipText)
             Assert.Equal(3, tree.Nodes(1).Nodes(0).ImageIndex)
             Assert.True(tree.Nodes(1).IsExpanded)
         End Using
-        Assert.Equal(2, mFe.mYe.aop.dcTemplateCategories.Count)
+        Assert.Equal(2, HelperModule.SecondTemplates.dcTemplateCategories.Count)
     End Sub
 
-    ' aou/aow read the shipped resource, so their MsgBox branch can't be reached from here; this
-    ' shows what it catches: a missing resource reads as "", and LoadFromXML throws on bad XML.
+    ' LoadTemplates/LoadSecondTemplates read the shipped resource, so their MsgBox branch can't be
+    ' reached from here; this shows what it catches: a missing resource reads as "", and
+    ' LoadFromXML throws on bad XML.
     <Theory>
     <InlineData("")>
     <InlineData("<dcTemplateInfo><dcTemplateCategories>")>
     Public Sub Templates_BadXmlThrowsForTheMessage(ByVal xml As String)
-        Assert.Equal("", mFe.mYe.aot("missing.xml"))
+        Assert.Equal("", HelperModule.ReadResourceText("missing.xml"))
         Assert.Throws(Of InvalidOperationException)(Function() dcTemplateInfo.LoadFromXML(xml))
     End Sub
 
@@ -50,7 +52,7 @@ Public Class HelpersTests
     <InlineData("docs/page.htm", False, "ERROR_RelativeURLInvalid")>
     <InlineData("http://exa mple.com:x/", False, "ERROR_GeneralURLFormatError")>
     Public Sub UrlCheck(ByVal url As String, ByVal valid As Boolean, ByVal message As String)
-        Dim result As m7e.mNe = mFe.mYe.aos(url)
+        Dim result As m7e.mNe = HelperModule.CheckUrl(url)
         Assert.Equal(valid, result.IsValid)
         If message Is Nothing Then Assert.Equal("", result.Message) Else Assert.StartsWith(Text(message), result.Message)
     End Sub
@@ -75,7 +77,7 @@ Public Class HelpersTests
         Dim internal = dcLinkButtonInfo.EnumLinkType.Internal
         Dim doc = Document({Link(code, internal, "page:3"), Link(code, internal, "page:6"), Link("someone", internal, "page:4"), New PDFAnnotation},
                            {Link(code, internal, "page:5"), Link(code, dcLinkButtonInfo.EnumLinkType.External, "http://example.com/page:4"), Link(code, internal, "page:2")})
-        mFe.mYe.aox(doc, 3, 5, 2)
+        HelperModule.RenumberLinkButtonPages(doc, 3, 5, 2)
         Dim targets = doc.Pages.SelectMany(Function(p) p.Annotations.OfType(Of PDFRectangleAnnotation)).Select(Function(r) dcLinkButtonInfo.LoadFromXML(m2e.mge.apt(r.Contents)).Target)
         Assert.Equal({"page:5", "page:6", "page:4", "page:7", "http://example.com/page:4", "page:2"}, targets)
     End Sub
@@ -83,14 +85,14 @@ Public Class HelpersTests
     <Fact>
     Public Sub LinkButtons_TrimContentsEndingIn20()
         Dim doc = Document({New PDFRectangleAnnotation With {.Contents = "AB20"}, New PDFAnnotation}, {New PDFRectangleAnnotation With {.Contents = "AB21"}})
-        mFe.mYe.aoy(doc)
+        HelperModule.TrimContentsEndingIn20(doc)
         Assert.Equal({"AB2", "AB21"}, doc.Pages.SelectMany(Function(p) p.Annotations.OfType(Of PDFRectangleAnnotation)).Select(Function(r) r.Contents))
     End Sub
 
     <Fact>
     Public Sub CommandAutoComplete_LoadsShippedList()
-        mFe.mYe.aoz()
-        Assert.Equal({"page:", "http://", "mailto:"}, mFe.mYe.apa().Cast(Of String))
+        HelperModule.LoadCommandAutoComplete()
+        Assert.Equal({"page:", "http://", "mailto:"}, HelperModule.GetCommandAutoCompleteStrings().Cast(Of String))
     End Sub
 
     <Theory>

@@ -43,7 +43,7 @@ Public Class WidgetEditorTests
         File.WriteAllText(Path.Combine(demoFolder, "manual.txt"), "manual")
         File.WriteAllText(Path.Combine(demoFolder, "editor.sh"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & Path.Combine(root, "args.txt") & """" & vbLf)
         Process.Start("chmod", "+x " & Path.Combine(demoFolder, "editor.sh")).WaitForExit()
-        mFe.mYe.Instance = New mPe.m9e(Path.Combine(root, "Widgets"))
+        Helpers.HelperModule.WidgetManager = New Widgets.WidgetManager(Path.Combine(root, "Widgets"))
         My.MySettings.Default.ContentsBasePath = ""
         My.MySettings.Default.DoNotShowRelativePathWarningDialog = False
     End Sub

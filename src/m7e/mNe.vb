@@ -1,6 +1,6 @@
 Namespace m7e
     ''' <summary>
-    ''' Result of the URL check (mYe.aos): whether the address is accepted, and why not.
+    ''' Result of the URL check (HelperModule.CheckUrl): whether the address is accepted, and why not.
     ''' </summary>
     Friend Class mNe
         Friend ReadOnly IsValid As Boolean

@@ -25,7 +25,7 @@ Namespace wizDeepClickEditor
             Else
                 oWidgetInfo = New dzWidgetInfo
             End If
-            Me.WidgetEditor.WidgetManagerControl = mFe.mYe.Instance
+            Me.WidgetEditor.WidgetManagerControl = Helpers.HelperModule.WidgetManager
             Me.WidgetEditor.WidgetInfos = oWidgetInfo
         End Sub
 

@@ -14,7 +14,7 @@ Partial Class ucWidgetInfoEditor
     ''' Must be set through WidgetManagerControl before Load; the tick handler, the tree handlers
     ''' and WidgetClassInfo all dereference it.
     ''' </summary>
-    Private WidgetManager As mPe.m9e
+    Private WidgetManager As Widgets.WidgetManager
     ''' <summary>
     ''' The _Old pair holds the widget last loaded or applied; the pair below holds the current tree
     ''' selection, which may not be applied yet.
@@ -56,8 +56,8 @@ Partial Class ucWidgetInfoEditor
         End Set
     End Property
 
-    Friend WriteOnly Property WidgetManagerControl() As mPe.m9e
-        Set(ByVal value As mPe.m9e)
+    Friend WriteOnly Property WidgetManagerControl() As Widgets.WidgetManager
+        Set(ByVal value As Widgets.WidgetManager)
             WidgetManager = value
         End Set
     End Property
@@ -114,7 +114,7 @@ Partial Class ucWidgetInfoEditor
         End If
         ' Set WidgetControlType before Load; the tree is built once here and the cast relies on
         ' matching integer values.
-        mFe.mYe.Instance.SetNodes(tvWidgetControls, True, CType(_WidgetControlType, minoFen.WidgetClassInfo.EnumAutoCompletionTarget))
+        Helpers.HelperModule.WidgetManager.SetNodes(tvWidgetControls, True, CType(_WidgetControlType, minoFen.WidgetClassInfo.EnumAutoCompletionTarget))
         ' ShowWidgetToControls runs on the first timer tick, 400 ms after Load, not inside Load
         ' itself.
         tmrInit.Start()

@@ -1,12 +1,12 @@
 Imports System.IO
 Imports minoFen
 
-Namespace mPe
+Namespace Widgets
     ''' <summary>
     ''' The widget manager: the catalogue read from a Widgets folder holding one sub-folder per
     ''' widget assembly, each described by its WidgetAssemblyInfo.xml (minoFen.WidgetAssemblyInfo).
     ''' </summary>
-    Friend Class m9e
+    Friend Class WidgetManager
         Friend Const AssemblyInfoFileName As String = "WidgetAssemblyInfo.xml"
         Private ReadOnly assemblies As New List(Of WidgetAssemblyInfo)
         Private images As ImageList

@@ -1,15 +1,15 @@
-Namespace mFe
-Module mYe
+Namespace Helpers
+Module HelperModule
 
 #Region "Module members"
 
     ''' <summary>
     ''' These start as empty instances, so callers never see Nothing before the loaders run.
     ''' </summary>
-    Friend aoo As New minoFen.dcTemplateInfo
-    Friend aop As New minoFen.dcTemplateInfo
-    Friend Instance As New mPe.m9e
-    Friend aor As New minoFen.dzCommandAutoCompleteInfo
+    Friend Templates As New minoFen.dcTemplateInfo
+    Friend SecondTemplates As New minoFen.dcTemplateInfo
+    Friend WidgetManager As New Widgets.WidgetManager
+    Friend CommandAutoCompleteInfo As New minoFen.dzCommandAutoCompleteInfo
 
 #End Region
 
@@ -17,7 +17,7 @@ Module mYe
 
 #Region "Entity types"
 
-    Friend Function aos(ByVal url As String) As m7e.mNe
+    Friend Function CheckUrl(ByVal url As String) As m7e.mNe
 
         Dim parsedUri As System.Uri
 
@@ -52,7 +52,7 @@ Module mYe
 
 #End Region
 
-    Friend Function aot(ByVal resourceName As Object) As String
+    Friend Function ReadResourceText(ByVal resourceName As Object) As String
         Dim resourceStream As System.IO.Stream
         Dim content As String
 
@@ -79,7 +79,7 @@ Module mYe
 
     End Function
 
-    Friend Sub aou()
+    Friend Sub LoadTemplates()
         Dim fileName As String
 
         fileName = ""
@@ -106,7 +106,7 @@ Module mYe
         Try
             ' A missing resource comes back as an empty string rather than an exception, so it
             ' reaches LoadFromXML instead of this message.
-            templateXml = aot(fileName)
+            templateXml = ReadResourceText(fileName)
 
         Catch ex As Exception
             MsgBox(My.Resources.TemplateFileNotRead & "; error message: " & ex.Message)
@@ -114,9 +114,9 @@ Module mYe
         End Try
 
         Try
-            ' If loading throws, aoo keeps its previous value, which starts as the empty instance
-            ' from its declaration.
-            aoo = minoFen.XmlSerializableClassBase(Of minoFen.dcTemplateInfo).LoadFromXML(templateXml)
+            ' If loading throws, Templates keeps its previous value, which starts as the empty
+            ' instance from its declaration.
+            Templates = minoFen.XmlSerializableClassBase(Of minoFen.dcTemplateInfo).LoadFromXML(templateXml)
 
         Catch ex As Exception
             MsgBox(My.Resources.ERROR_InvalidTemplateXMLString, MsgBoxStyle.Critical)
@@ -124,7 +124,7 @@ Module mYe
 
     End Sub
 
-    Friend Sub aov(ByVal templateInfo As minoFen.dcTemplateInfo, ByVal treeView As System.Windows.Forms.TreeView, ByVal expandAll As Boolean)
+    Friend Sub FillTemplateTree(ByVal templateInfo As minoFen.dcTemplateInfo, ByVal treeView As System.Windows.Forms.TreeView, ByVal expandAll As Boolean)
 
         treeView.Nodes.Clear()
 
@@ -175,9 +175,10 @@ Module mYe
     End Sub
 
     ''' <summary>
-    ''' This mirrors aou but fills aop. Keep the culture mapping of the two in step.
+    ''' This mirrors LoadTemplates but fills SecondTemplates. Keep the culture mapping of the two
+    ''' in step.
     ''' </summary>
-    Friend Sub aow()
+    Friend Sub LoadSecondTemplates()
         Dim fileName As String
 
         fileName = ""
@@ -201,14 +202,14 @@ Module mYe
 
         Dim templateXml As String = ""
         Try
-            templateXml = aot(fileName)
+            templateXml = ReadResourceText(fileName)
         Catch ex As Exception
             MsgBox(My.Resources.TemplateFileNotRead & "; error message: " & ex.Message)
             Exit Sub
         End Try
 
         Try
-            aop = minoFen.XmlSerializableClassBase(Of minoFen.dcTemplateInfo).LoadFromXML(templateXml)
+            SecondTemplates = minoFen.XmlSerializableClassBase(Of minoFen.dcTemplateInfo).LoadFromXML(templateXml)
         Catch ex As Exception
             MsgBox(My.Resources.ERROR_InvalidTemplateXMLString, MsgBoxStyle.Critical)
         End Try
@@ -220,7 +221,7 @@ Module mYe
     ''' Every page is scanned. firstPage and lastPage limit which link targets are renumbered, not
     ''' which pages are searched.
     ''' </summary>
-    Friend Sub aox(ByVal document As O2S.Components.PDFView4NET.PDFDocument, ByVal firstPage As Integer, ByVal lastPage As Integer, ByVal pageOffset As Integer)
+    Friend Sub RenumberLinkButtonPages(ByVal document As O2S.Components.PDFView4NET.PDFDocument, ByVal firstPage As Integer, ByVal lastPage As Integer, ByVal pageOffset As Integer)
 
         With document
 
@@ -286,7 +287,7 @@ Module mYe
 
 #Region "ADDED/MODIFIED M19H V021 REQ19-2"
 
-    Friend Sub aoy(ByVal document As O2S.Components.PDFView4NET.PDFDocument)
+    Friend Sub TrimContentsEndingIn20(ByVal document As O2S.Components.PDFView4NET.PDFDocument)
 
         With document
 
@@ -322,7 +323,7 @@ Module mYe
 
 #Region "ADDED/MODIFIED M19H V021 REQ5-2"
 
-    Friend Sub aoz()
+    Friend Sub LoadCommandAutoComplete()
 
         Dim resourceName As String = ""
 
@@ -331,25 +332,25 @@ Module mYe
         Dim autoCompleteXml As String = ""
 
         Try
-            autoCompleteXml = aot(resourceName)
+            autoCompleteXml = ReadResourceText(resourceName)
 
-            ' Any failure while reading or parsing leaves aor empty, so apa returns an empty
-            ' collection.
-            aor = minoFen.XmlSerializableClassBase(Of minoFen.dzCommandAutoCompleteInfo).LoadFromXML(autoCompleteXml)
+            ' Any failure while reading or parsing leaves CommandAutoCompleteInfo empty, so
+            ' GetCommandAutoCompleteStrings returns an empty collection.
+            CommandAutoCompleteInfo = minoFen.XmlSerializableClassBase(Of minoFen.dzCommandAutoCompleteInfo).LoadFromXML(autoCompleteXml)
 
         Catch ex As Exception
-            'The module level variable aor is not instaniated with custom application settings.
-            aor = New minoFen.dzCommandAutoCompleteInfo
+            'The module level variable CommandAutoCompleteInfo is not instaniated with custom application settings.
+            CommandAutoCompleteInfo = New minoFen.dzCommandAutoCompleteInfo
         End Try
 
     End Sub
 
-    Friend Function apa() As System.Windows.Forms.AutoCompleteStringCollection
+    Friend Function GetCommandAutoCompleteStrings() As System.Windows.Forms.AutoCompleteStringCollection
 
         Dim commandString As minoFen.dzCommandAutoCompleteString
         Dim collection As System.Windows.Forms.AutoCompleteStringCollection = New System.Windows.Forms.AutoCompleteStringCollection
 
-        For Each commandString In aor.dzCommandAutoCompleteStrings
+        For Each commandString In CommandAutoCompleteInfo.dzCommandAutoCompleteStrings
             collection.Add(commandString.CommandString)
         Next
 
