@@ -52,13 +52,13 @@ Public Class HelpersTests
     <InlineData("docs/page.htm", False, "ERROR_RelativeURLInvalid")>
     <InlineData("http://exa mple.com:x/", False, "ERROR_GeneralURLFormatError")>
     Public Sub UrlCheck(ByVal url As String, ByVal valid As Boolean, ByVal message As String)
-        Dim result As m7e.mNe = HelperModule.CheckUrl(url)
+        Dim result As UrlCheckResult = HelperModule.CheckUrl(url)
         Assert.Equal(valid, result.IsValid)
         If message Is Nothing Then Assert.Equal("", result.Message) Else Assert.StartsWith(Text(message), result.Message)
     End Sub
 
     Private Shared Function Link(ByVal author As String, ByVal type As dcLinkButtonInfo.EnumLinkType, ByVal target As String) As PDFRectangleAnnotation
-        Return New PDFRectangleAnnotation With {.Author = author, .Contents = te.l.gq(New dcLinkButtonInfo With {.LinkType = type, .Target = target}.ToXML())}
+        Return New PDFRectangleAnnotation With {.Author = author, .Contents = TextEncoder.Encode(New dcLinkButtonInfo With {.LinkType = type, .Target = target}.ToXML())}
     End Function
 
     Private Shared Function Document(ParamArray pages As PDFAnnotation()()) As PDFDocument
@@ -78,7 +78,7 @@ Public Class HelpersTests
         Dim doc = Document({Link(code, internal, "page:3"), Link(code, internal, "page:6"), Link("someone", internal, "page:4"), New PDFAnnotation},
                            {Link(code, internal, "page:5"), Link(code, dcLinkButtonInfo.EnumLinkType.External, "http://example.com/page:4"), Link(code, internal, "page:2")})
         HelperModule.RenumberLinkButtonPages(doc, 3, 5, 2)
-        Dim targets = doc.Pages.SelectMany(Function(p) p.Annotations.OfType(Of PDFRectangleAnnotation)).Select(Function(r) dcLinkButtonInfo.LoadFromXML(m2e.mge.apt(r.Contents)).Target)
+        Dim targets = doc.Pages.SelectMany(Function(p) p.Annotations.OfType(Of PDFRectangleAnnotation)).Select(Function(r) dcLinkButtonInfo.LoadFromXML(StringHelper.Decode(r.Contents)).Target)
         Assert.Equal({"page:5", "page:6", "page:4", "page:7", "http://example.com/page:4", "page:2"}, targets)
     End Sub
 
@@ -163,8 +163,8 @@ Public Class HelpersTests
 
     <Fact>
     Public Sub SearchParametersAndEditorDefaults()
-        Assert.Equal("14616True14620146240", New m7e.SearchParameters(True).Describe())
-        Assert.Equal("14616False14620abc146243", New m7e.SearchParameters(False, "abc", 3).Describe())
+        Assert.Equal("14616True14620146240", New SearchParameters(True).Describe())
+        Assert.Equal("14616False14620abc146243", New SearchParameters(False, "abc", 3).Describe())
         Assert.Equal({3.0, 1.5, -1.0}, {m4e.EditorDefaults.LargeFactor, m4e.EditorDefaults.SmallFactor, CDbl(m4e.EditorDefaults.DefaultIndex)})
         Assert.Equal("14628", m4e.EditorDefaults.DefaultText)
     End Sub

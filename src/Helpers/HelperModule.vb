@@ -17,13 +17,13 @@ Module HelperModule
 
 #Region "Entity types"
 
-    Friend Function CheckUrl(ByVal url As String) As m7e.mNe
+    Friend Function CheckUrl(ByVal url As String) As UrlCheckResult
 
         Dim parsedUri As System.Uri
 
         ' The length check runs outside the Try, so url must not be Nothing. "ab" is rejected here
         ' before any parsing.
-        If url.Length < 3 Then Return New m7e.mNe(False, My.Resources.ERROR_TooShortURL)
+        If url.Length < 3 Then Return New UrlCheckResult(False, My.Resources.ERROR_TooShortURL)
 
         Try
             ' Building the Uri makes malformed text throw into the catch below. Whether the
@@ -33,18 +33,18 @@ Module HelperModule
             ' These prefixes are compared in lower case. Anything else is rejected even if the Uri
             ' parsed.
             If url.ToLower.StartsWith("www.") OrElse url.ToLower.StartsWith("?") OrElse url.ToLower.StartsWith("%3f") OrElse url.ToLower.StartsWith("[url prefix 4]") OrElse url.ToLower.StartsWith("[url prefix 5]") Then
-                Return New m7e.mNe(True)
+                Return New UrlCheckResult(True)
             ElseIf url.StartsWith("\") Then
-                Return New m7e.mNe(True)
+                Return New UrlCheckResult(True)
             ElseIf url.StartsWith("#") Then
-                Return New m7e.mNe(True)
+                Return New UrlCheckResult(True)
             Else
-                Return New m7e.mNe(False, My.Resources.ERROR_RelativeURLInvalid)
+                Return New UrlCheckResult(False, My.Resources.ERROR_RelativeURLInvalid)
             End If
 
         Catch ex As Exception
 
-            Return New m7e.mNe(False, My.Resources.ERROR_GeneralURLFormatError & "System.UriFormatException, error message: " & ex.Message)
+            Return New UrlCheckResult(False, My.Resources.ERROR_GeneralURLFormatError & "System.UriFormatException, error message: " & ex.Message)
 
         End Try
 
@@ -245,7 +245,7 @@ Module HelperModule
                                 ' touched.
                                 Case "deepClickCode"
 
-                                    linkInfo = minoFen.dcLinkButtonInfo.LoadFromXML(m2e.mge.apt(rectangle.Contents))
+                                    linkInfo = minoFen.dcLinkButtonInfo.LoadFromXML(StringHelper.Decode(rectangle.Contents))
 
                                     Select Case linkInfo.LinkType
 
@@ -265,7 +265,7 @@ Module HelperModule
 
                                                 linkInfo.Target = "page:" & CType((pageNumber + pageOffset), String)
 
-                                                rectangle.Contents = te.l.gq(linkInfo.ToXML)
+                                                rectangle.Contents = TextEncoder.Encode(linkInfo.ToXML)
 
                                             End If
 

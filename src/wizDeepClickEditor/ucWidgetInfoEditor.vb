@@ -683,11 +683,11 @@ Partial Class ucWidgetInfoEditor
                 Case "image"
                     FileDialog.Filter = My.Resources.Resources.Dialog_SupportedImageFormat & "|*.bmp;*.gif;*.jpg;*.jpeg;*.png|" & My.Resources.Resources.Dialog_AllFiles & "|*.*"
                 Case "video"
-                    FileDialog.Filter = My.Resources.Resources.Dialog_SupportedVideoFormat & mSe.mle.GetVideoFilter(True, True)
+                    FileDialog.Filter = My.Resources.Resources.Dialog_SupportedVideoFormat & Helpers.FileHelper.GetVideoFilter(True, True)
                 Case "music"
                     FileDialog.Filter = My.Resources.Resources.Dialog_SupportedMusicFormat & "|*.mp3;*.wav;*.wma|" & My.Resources.Resources.Dialog_AllFiles & "|*.*"
                 Case "media"
-                    FileDialog.Filter = My.Resources.Resources.Dialog_SupportedMediaFormat & mSe.mle.GetMediaFilter(True, True)
+                    FileDialog.Filter = My.Resources.Resources.Dialog_SupportedMediaFormat & Helpers.FileHelper.GetMediaFilter(True, True)
                 Case "xaml"
                     FileDialog.Filter = My.Resources.Resources.Dialog_XamlFile & "|*.xaml"
                 Case "xml"
@@ -709,9 +709,9 @@ Partial Class ucWidgetInfoEditor
                     ' example base C:\Contents and file C:\Contents\img\a.png give "/img/a.png".
                     ' The prefix test ignores case and ends at a separator, so C:\Contents2 is outside.
                     gridParams(e.RowIndex, e.ColIndex).Text = FileDialog.FileName.Substring(sBasePath.Length).Replace(CStr(Path.DirectorySeparatorChar), "/")
-                ElseIf m2e.mge.IsNetworkPath(FileDialog.FileName) Then
+                ElseIf Helpers.StringHelper.IsNetworkPath(FileDialog.FileName) Then
                     gridParams(e.RowIndex, e.ColIndex).Text = FileDialog.FileName
-                ElseIf m2e.mge.IsLocalDrivePath(FileDialog.FileName) Then
+                ElseIf Helpers.StringHelper.IsLocalDrivePath(FileDialog.FileName) Then
                     ' Local files outside the base folder are copied after confirmation, or
                     ' straight away when that dialog is turned off.
                     If My.Settings.DoNotShowRelativePathWarningDialog OrElse (New frmConfirmCopyFileToContentBaseFolder).ShowDialog() = DialogResult.OK Then
@@ -748,7 +748,7 @@ Partial Class ucWidgetInfoEditor
         Dim sTarget As String
 
         Try
-            sTarget = mSe.mle.CopyFileToFolder(sSourceFile, sBasePath, sSubFolder)
+            sTarget = Helpers.FileHelper.CopyFileToFolder(sSourceFile, sBasePath, sSubFolder)
             ' An empty target leaves the cell text unchanged.
             If sTarget <> "" Then
                 sCellText = sTarget.Substring(sBasePath.Length).Replace(CStr(Path.DirectorySeparatorChar), "/")

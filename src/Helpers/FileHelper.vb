@@ -1,8 +1,8 @@
 Imports System.IO
 
-Namespace mSe
+Namespace Helpers
     ''' <summary>File dialog filters for media files and the copy into the contents folder.</summary>
-    Friend Module mle
+    Friend Module FileHelper
         Private Const VideoExtensions As String = "*.avi;*.mpg;*.mpeg;*.mp4;*.wmv;*.mov;*.flv"
         Private Const AudioExtensions As String = "*.mp3;*.wav;*.wma"
 

@@ -1,8 +1,8 @@
-Namespace m7e
+Namespace Helpers
     ''' <summary>
     ''' Result of the URL check (HelperModule.CheckUrl): whether the address is accepted, and why not.
     ''' </summary>
-    Friend Class mNe
+    Friend Class UrlCheckResult
         Friend ReadOnly IsValid As Boolean
         Friend ReadOnly Message As String
 

@@ -1,7 +1,7 @@
 Imports Microsoft.VisualBasic
 Imports System
 
-Namespace m7e
+Namespace Helpers
 ''' <summary>
 ''' Search Input Parameter
 ''' </summary>

@@ -1,11 +1,11 @@
 Imports System.IO
 
-Namespace m2e
-    Friend Module mge
+Namespace Helpers
+    Friend Module StringHelper
         ''' <summary>
-        ''' Decodes what te.l.gq encoded.
+        ''' Decodes what TextEncoder.Encode encoded.
         ''' </summary>
-        Friend Function apt(ByVal text As String) As String
+        Friend Function Decode(ByVal text As String) As String
             Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(text))
         End Function
 
