@@ -128,14 +128,14 @@ Public Class HelpersTests
         Dim file = Path.Combine(root, "history.txt")
         Dim lines = HistoryLines(root)
         IO.File.WriteAllLines(file, lines)
-        Dim history As New mve.RecentPathsHistory(file) With {.MaxCount = 2}
+        Dim history As New History.RecentPathsHistory(file) With {.MaxCount = 2}
         history.Load()
         Assert.Equal({lines(4).Trim(), lines(5)}, history.Items)
         Assert.Equal(history.Items, IO.File.ReadAllLines(file))
         history.Items.AddRange({"x", "y", "z"})
         history.Save()
         Assert.Equal({"y", "z"}, IO.File.ReadAllLines(file))
-        Dim none As New mve.RecentPathsHistory(Path.Combine(root, "none.txt"))
+        Dim none As New History.RecentPathsHistory(Path.Combine(root, "none.txt"))
         none.Load()
         Assert.Empty(none.Items)
         Directory.Delete(root, True)
@@ -152,9 +152,9 @@ Public Class HelpersTests
         Try
             Dim lines = HistoryLines(root)
             IO.File.WriteAllLines(file, lines)
-            mye.RecentFolders.Load()
-            Assert.Equal({lines(0), lines(4).Trim(), lines(5)}, mye.RecentFolders.Folders)
-            Assert.Equal(mye.RecentFolders.Folders, IO.File.ReadAllLines(file))
+            History.RecentFolders.Load()
+            Assert.Equal({lines(0), lines(4).Trim(), lines(5)}, History.RecentFolders.Folders)
+            Assert.Equal(History.RecentFolders.Folders, IO.File.ReadAllLines(file))
         Finally
             If saved Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, saved)
             Directory.Delete(root, True)
@@ -165,8 +165,8 @@ Public Class HelpersTests
     Public Sub SearchParametersAndEditorDefaults()
         Assert.Equal("14616True14620146240", New SearchParameters(True).Describe())
         Assert.Equal("14616False14620abc146243", New SearchParameters(False, "abc", 3).Describe())
-        Assert.Equal({3.0, 1.5, -1.0}, {m4e.EditorDefaults.LargeFactor, m4e.EditorDefaults.SmallFactor, CDbl(m4e.EditorDefaults.DefaultIndex)})
-        Assert.Equal("14628", m4e.EditorDefaults.DefaultText)
+        Assert.Equal({3.0, 1.5, -1.0}, {wizDeepClickEditor.EditorDefaults.LargeFactor, wizDeepClickEditor.EditorDefaults.SmallFactor, CDbl(wizDeepClickEditor.EditorDefaults.DefaultIndex)})
+        Assert.Equal("14628", wizDeepClickEditor.EditorDefaults.DefaultText)
     End Sub
 
     <Theory>

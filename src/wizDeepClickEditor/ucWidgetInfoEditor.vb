@@ -24,7 +24,7 @@ Partial Class ucWidgetInfoEditor
     Private _AssemblyName As String
     Private _ClassName As String
     Private _WidgetControlType As EnumWidgetControlType
-    Friend Event WidgetInfoChanged(ByVal sender As Object, ByVal e As mre.WidgetEventArgs)
+    Friend Event WidgetInfoChanged(ByVal sender As Object, ByVal e As WidgetEventArgs)
     Friend Event WidgetInfoLoaded(ByVal sender As Object, ByVal e As EventArgs)
     ''' <summary>
     ''' The integer values of these members are cast straight to
@@ -490,7 +490,7 @@ Partial Class ucWidgetInfoEditor
         oWidgetClass = WidgetManager.GetWidgetClassInfo(_AssemblyName, _ClassName)
         If oWidgetClass IsNot Nothing Then
             ' Listeners are told only when the class is actually installed.
-            RaiseEvent WidgetInfoChanged(Me, New mre.WidgetEventArgs With {.Widget = oWidgetClass})
+            RaiseEvent WidgetInfoChanged(Me, New WidgetEventArgs With {.Widget = oWidgetClass})
         End If
     End Sub
 

@@ -1,7 +1,7 @@
 Imports Microsoft.VisualBasic
 Imports System
 
-Namespace m4e
+Namespace wizDeepClickEditor
 Friend Class EditorDefaults
     Friend Shared LargeFactor As Double
     Friend Shared SmallFactor As Double

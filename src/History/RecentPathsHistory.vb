@@ -2,7 +2,7 @@ Imports System
 Imports Microsoft.VisualBasic
 Imports System.Collections.Generic
 
-Namespace mve
+Namespace History
 ''' <summary>
 ''' This class handle the recently used paths list
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic
 
-Namespace mye
+Namespace History
 ''' <summary>
 ''' This module handle the full path user folders recently used by user
 ''' </summary>

@@ -1,4 +1,4 @@
-Namespace mre
+Namespace wizDeepClickEditor
 ''' <summary>
 ''' Base on System.EventArgs
 ''' </summary>
