@@ -52,34 +52,34 @@ Module PublicModule
     End Sub
 
     Friend Sub RunDocZoomInstaller(ByVal cDocZoomInstallerExeFullPath As String, ByVal cDocZoomConfigFullPath As String, ByVal bWaitForProcessEnds As Boolean)
-        Dim cDocZoomConfigEditorAppName As String
-        Dim oDocZoomConfigEditorProcess As Process
+        Dim cDocZoomInstallerAppName As String
+        Dim oDocZoomInstallerProcess As Process
         Dim oDocZoomInstallerProcessStartInfo As ProcessStartInfo
 
-        cDocZoomConfigEditorAppName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, aXe.aVe.brq(14692))
+        cDocZoomInstallerAppName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, aXe.aVe.brq(14692))
 
         'Check DocZoomInstaller exists
-        If Not File.Exists(cDocZoomConfigEditorAppName) Then
+        If Not File.Exists(cDocZoomInstallerAppName) Then
             MsgBox(My.Resources.MSG_DocZoomInstallerNotFound, MsgBoxStyle.Critical, Application.ProductName)
             Exit Sub
         End If
 
-        oDocZoomConfigEditorProcess = New Process
-        oDocZoomInstallerProcessStartInfo = oDocZoomConfigEditorProcess.StartInfo
-        oDocZoomInstallerProcessStartInfo.FileName = cDocZoomConfigEditorAppName
+        oDocZoomInstallerProcess = New Process
+        oDocZoomInstallerProcessStartInfo = oDocZoomInstallerProcess.StartInfo
+        oDocZoomInstallerProcessStartInfo.FileName = cDocZoomInstallerAppName
         oDocZoomInstallerProcessStartInfo.Arguments = String.Format(aXe.aVe.brq(14696), cDocZoomInstallerExeFullPath, cDocZoomConfigFullPath)
         oDocZoomInstallerProcessStartInfo = Nothing
 
         Wait(0.1)
-        If oDocZoomConfigEditorProcess.Start() Then
+        If oDocZoomInstallerProcess.Start() Then
             If bWaitForProcessEnds Then
-                'It must wait the DocZoomConfigEditor exit, to let "recognize with new configuration" process continue
-                oDocZoomConfigEditorProcess.WaitForExit()
+                'It must wait the DocZoomInstaller exit, to let "recognize with new configuration" process continue
+                oDocZoomInstallerProcess.WaitForExit()
             End If
         Else
             MsgBox(My.Resources.MSG_RelatedAppNotStarted, MsgBoxStyle.Information, Nothing)
         End If
-        oDocZoomConfigEditorProcess.Dispose()
+        oDocZoomInstallerProcess.Dispose()
     End Sub
 
     Friend Sub Wait(ByVal nSeconds As Single)

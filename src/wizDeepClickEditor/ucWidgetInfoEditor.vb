@@ -126,7 +126,7 @@ Partial Class ucWidgetInfoEditor
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrInit.Tick
+    Private Sub tmrInit_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrInit.Tick
         ' Stopped first so the tick runs only once.
         tmrInit.Stop()
         Me.ShowWidgetToControls()
@@ -279,7 +279,7 @@ Partial Class ucWidgetInfoEditor
 
     End Sub
 
-    Private Sub cboWidgets_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboWidgetList.SelectionChangeCommitted
+    Private Sub cboWidgetList_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboWidgetList.SelectionChangeCommitted
         Me.Focus()
     End Sub
 
@@ -315,7 +315,7 @@ Partial Class ucWidgetInfoEditor
         End If
     End Sub
 
-    Private Sub treeViewSharpTrees_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tvWidgetControls_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.tvWidgetControls.Select()
         Me.tvWidgetControls.Focus()
     End Sub
@@ -324,7 +324,7 @@ Partial Class ucWidgetInfoEditor
     ''' Syncs the tree with the combo before it opens: by Tag when a widget is set, otherwise by the
     ''' shown text.
     ''' </summary>
-    Private Sub cboWidgets_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboWidgetList.DropDown
+    Private Sub cboWidgetList_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboWidgetList.DropDown
         If Me.cboWidgetList.Text <> String.Empty Then
             If Me.cboWidgetList.Tag <> "" Then
                 Me.tvWidgetControls.SelectedNode = Me.SearchNodeWithTag(Me.tvWidgetControls.Nodes, CStr(Me.cboWidgetList.Tag))
@@ -382,7 +382,7 @@ Partial Class ucWidgetInfoEditor
         Return Nothing
     End Function
 
-    Private Sub treeViewSharpTrees_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvWidgetControls.MouseEnter
+    Private Sub tvWidgetControls_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvWidgetControls.MouseEnter
         If Not Me.tvWidgetControls.Focused Then
             Me.tvWidgetControls.Focus()
         End If
@@ -390,7 +390,7 @@ Partial Class ucWidgetInfoEditor
 
 #Region "界面控件事件"
 
-    Private Sub treeViewSharpTrees_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvWidgetControls.NodeMouseClick
+    Private Sub tvWidgetControls_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvWidgetControls.NodeMouseClick
         Me.tvWidgetControls.SelectedNode = e.Node
         If Me.tvWidgetControls.SelectedNode Is Nothing Then Exit Sub
 

@@ -29,16 +29,16 @@ Namespace wizDeepClickEditor.ButtonEditCell
 
             Dim nowOnTheLeft As Integer = 0
 
-            Dim ltr As Boolean = False
+            Dim isRightToLeft As Boolean = False
             ' AndAlso binds tighter than OrElse. The cell reads right to left if the grid inherits
             ' direction and is right-to-left, or if the style forces Yes.
             If Me.Grid.RightToLeft = System.Windows.Forms.RightToLeft.Inherit AndAlso Me.Grid.IsRightToLeft() OrElse style.RightToLeft = System.Windows.Forms.RightToLeft.Yes Then
-                ltr = True
+                isRightToLeft = True
             End If
 
             ' The button sits at the physical left when IsLeft is set in a left-to-right cell, or
             ' IsLeft is clear in a right-to-left cell. Otherwise it sits at the right.
-            If propertiesObj.ButtonEditInfo.IsLeft Xor ltr Then
+            If propertiesObj.ButtonEditInfo.IsLeft Xor isRightToLeft Then
                 ' The button is Width wide and 20 high, centred in a left strip. With bounds
                 ' 0..100 and Width 20, the button is at 0..20 and the text area becomes 20..100.
                 buttonsBounds(0) = GridUtil.CenterInRect(Rectangle.FromLTRB(innerBounds.Left, innerBounds.Top, innerBounds.Left + propertiesObj.ButtonEditInfo.Width, innerBounds.Bottom), New Size(propertiesObj.ButtonEditInfo.Width, 20))
