@@ -52,17 +52,15 @@ Module HelperModule
 
 #End Region
 
-    Friend Function ReadResourceText(ByVal resourceName As Object) As String
+    Friend Function ReadResourceText(ByVal resourceName As String) As String
         Dim resourceStream As System.IO.Stream
         Dim content As String
 
         ' A resource that is not found returns an empty string instead of throwing.
-        resourceStream = Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(CType(resourceName, String))
+        resourceStream = Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(resourceName)
 
         If resourceStream Is Nothing Then
             Return ""
-        Else
-            content = ""
         End If
 
         Dim reader As System.IO.StreamReader = New System.IO.StreamReader(resourceStream)
@@ -82,7 +80,6 @@ Module HelperModule
     Friend Sub LoadTemplates()
         Dim fileName As String
 
-        fileName = ""
         Dim cultureName As String = System.Globalization.CultureInfo.CurrentUICulture.ToString.ToLower
         ' Every branch yields the same file name, so the UI culture does not change which template
         ' is loaded.
@@ -181,7 +178,6 @@ Module HelperModule
     Friend Sub LoadSecondTemplates()
         Dim fileName As String
 
-        fileName = ""
         Dim cultureName As String = System.Globalization.CultureInfo.CurrentUICulture.ToString.ToLower
 
         Select Case cultureName
@@ -263,7 +259,7 @@ Module HelperModule
                                             ' target always uses the "page:" prefix.
                                             If pageNumber >= firstPage AndAlso pageNumber <= lastPage Then
 
-                                                linkInfo.Target = "page:" & CType((pageNumber + pageOffset), String)
+                                                linkInfo.Target = "page:" & (pageNumber + pageOffset)
 
                                                 rectangle.Contents = TextEncoder.Encode(linkInfo.ToXML)
 
@@ -325,9 +321,7 @@ Module HelperModule
 
     Friend Sub LoadCommandAutoComplete()
 
-        Dim resourceName As String = ""
-
-        resourceName = "[command auto-complete resource]"
+        Dim resourceName As String = "[command auto-complete resource]"
 
         Dim autoCompleteXml As String = ""
 

@@ -11,18 +11,11 @@ Friend Class SearchParameters
     Friend SearchText As String
     Friend PageIndex As Integer
     Friend Sub New(ByVal flag As Boolean)
-        ' The values set first are overwritten below; this overload always leaves SearchText empty
-        ' and PageIndex 0.
-        SearchFlag = False
-        SearchText = ""
-        PageIndex = 0
+        ' This overload always leaves SearchText empty and PageIndex 0.
         SearchFlag = flag
         SearchText = ""
     End Sub
     Friend Sub New(ByVal flag As Boolean, ByVal text As String, ByVal page As Integer)
-        SearchFlag = False
-        SearchText = ""
-        PageIndex = 0
         SearchFlag = flag
         SearchText = text
         PageIndex = page

@@ -200,7 +200,6 @@ Partial Class ucWidgetInfoEditor
         _OldClassName = oWidget.FullClassName
         _AssemblyName = oWidget.AssemblyName
         _ClassName = oWidget.FullClassName
-        oWidget = Nothing
 
         If _ClassName <> "" Then
             Me.EnableWidgetParamSetting()
@@ -222,7 +221,6 @@ Partial Class ucWidgetInfoEditor
         Dim oParam As Parameter = Nothing
         Dim i As Integer
 
-        initParam = Nothing
         ' Grid rows are 1-based because row 0 is the header, hence i + 1.
         For i = 0 To gridParams.RowCount - 1
             paramName = CStr(gridParams(i + 1, 1).Tag)
@@ -838,13 +836,10 @@ Partial Class ucWidgetInfoEditor
         Dim pamInfo As InitParamInfo
         Dim i As Integer
 
-        sArguments = ""
         ' The base folder is always passed first, as /ContentsBasePath:"<folder>".
         sArguments = "/ContentsBasePath:""" & My.Settings.ContentsBasePath & """"
         If gridParams.RowCount <= 0 Then Return sArguments
 
-        pamInfo = Nothing
-        Dim sValue As String = ""
         For i = 1 To gridParams.RowCount
             If gridParams(i, 2).Tag IsNot Nothing Then
                 If TypeOf gridParams(i, 2).Tag Is InitParamInfo Then

@@ -114,8 +114,8 @@ Namespace wizDeepClickEditor.ButtonEditCell
         ''' </remarks>
         Protected Overridable Sub OnDrawButtonFace(ByVal e As GridDrawButtonFaceEventArgs)
             ' The owner's model must be a ButtonEditCellModel. Otherwise the cast yields Nothing
-            ' and raising the event fails. IIf evaluates both branches before it chooses one.
-            CType(IIf(TypeOf Owner.Model Is ButtonEditCellModel, Owner.Model, Nothing), ButtonEditCellModel).RaiseDrawButtonFace(e)
+            ' and raising the event fails.
+            TryCast(Owner.Model, ButtonEditCellModel).RaiseDrawButtonFace(e)
         End Sub
 
         ''' <summary>
@@ -181,9 +181,9 @@ Namespace wizDeepClickEditor.ButtonEditCell
                             ' The image is drawn 4 pixels smaller than the bounds, at a 1-pixel
                             ' offset when pushed and a 2-pixel offset otherwise. For example, 20
                             ' by 16 bounds give a 16 by 12 image at (1,1) or (2,2).
-                            DrawingUtils.DrawImage(g, CType(IIf(TypeOf BEStyle.ButtonEditInfo.Image Is Image, BEStyle.ButtonEditInfo.Image, Nothing), Image), CSng(Bounds.X + 1), CSng(Bounds.Y + 1), CSng(Bounds.Width - 4), CSng(Bounds.Height - 4))
+                            DrawingUtils.DrawImage(g, BEStyle.ButtonEditInfo.Image, CSng(Bounds.X + 1), CSng(Bounds.Y + 1), CSng(Bounds.Width - 4), CSng(Bounds.Height - 4))
                         Else
-                            DrawingUtils.DrawImage(g, CType(IIf(TypeOf BEStyle.ButtonEditInfo.Image Is Image, BEStyle.ButtonEditInfo.Image, Nothing), Image), CSng(Bounds.X + 2), CSng(Bounds.Y + 2), CSng(Bounds.Width - 4), CSng(Bounds.Height - 4))
+                            DrawingUtils.DrawImage(g, BEStyle.ButtonEditInfo.Image, CSng(Bounds.X + 2), CSng(Bounds.Y + 2), CSng(Bounds.Width - 4), CSng(Bounds.Height - 4))
                         End If
                     End If
                     Return
@@ -232,7 +232,6 @@ Namespace wizDeepClickEditor.ButtonEditCell
             End If
 
             Dim symbolFont As Font = style.GdipFont
-            Dim formatter As New StringFormat()
 
             Dim isRightToLeft As Boolean = False
             ' Right-to-left applies when the grid inherits the setting and resolves to
@@ -243,21 +242,9 @@ Namespace wizDeepClickEditor.ButtonEditCell
                 isRightToLeft = True
             End If
 
-            If isRightToLeft Then
-                formatter.FormatFlags = formatter.FormatFlags Or StringFormatFlags.DirectionRightToLeft
-            End If
-
-            formatter.Alignment = StringAlignment.Center
-            formatter.LineAlignment = StringAlignment.Center
-            formatter.HotkeyPrefix = style.HotkeyPrefix
-            formatter.Trimming = style.Trimming
-            If Not style.WrapText Then
-                formatter.FormatFlags = StringFormatFlags.NoWrap
-            End If
-
             ' When the grid prints in black-and-white mode, the text is black instead of the
             ' configured text color.
-            Dim textColor As Color = CType(IIf(Grid.PrintingMode AndAlso Grid.Model.Properties.BlackWhite, Color.Black, BEStyle.ButtonEditInfo.TextColor), Color)
+            Dim textColor As Color = If(Grid.PrintingMode AndAlso Grid.Model.Properties.BlackWhite, Color.Black, BEStyle.ButtonEditInfo.TextColor)
 
             If isDisabled Then
                 ' Disabled text uses the system disabled look inside the inset rectangle.
@@ -265,14 +252,12 @@ Namespace wizDeepClickEditor.ButtonEditCell
             ElseIf drawPushed Then
                 DrawText(g, BEStyle.ButtonEditInfo.Text, symbolFont, buttonRect, style, textColor, False, isRightToLeft)
             ElseIf buttonState = ButtonState.Flat Then
-                DrawText(g, BEStyle.ButtonEditInfo.Text, symbolFont, New Rectangle(buttonRect.Left, buttonRect.Top, buttonRect.Width, buttonRect.Height), style, textColor, False, isRightToLeft)
+                DrawText(g, BEStyle.ButtonEditInfo.Text, symbolFont, buttonRect, style, textColor, False, isRightToLeft)
             Else
                 ' A raised, unpushed button draws its text one pixel right and down of the inset
                 ' rectangle.
                 DrawText(g, BEStyle.ButtonEditInfo.Text, symbolFont, New Rectangle(buttonRect.Left + 1, buttonRect.Top + 1, buttonRect.Width, buttonRect.Height), style, textColor, False, isRightToLeft)
             End If
-
-            formatter.Dispose()
         End Sub
 
         ''' <summary>
@@ -301,8 +286,7 @@ Namespace wizDeepClickEditor.ButtonEditCell
             Dim orientation As Integer = style.ReadOnlyFont.Orientation
             ' A nonzero font orientation draws the text rotated by that many degrees.
             If orientation <> 0 Then
-                Dim angle As Single = orientation
-                RotatePaint.DrawRotatedString(g, displayText, font, textBrush, textRectangle, format, angle)
+                RotatePaint.DrawRotatedString(g, displayText, font, textBrush, textRectangle, format, orientation)
             Else
                 ' right aligned text is measured and drawn left aligned
                 If format.Alignment = StringAlignment.Far Then
@@ -332,13 +316,12 @@ Namespace wizDeepClickEditor.ButtonEditCell
         End Sub
 
         Friend Shared Function GetTextWidth(ByVal g As Graphics, ByVal text As String, ByVal font As Font) As Integer
-            Dim layoutRect As RectangleF = RectangleF.Empty
             Dim format As New StringFormat()
             ' Measurement lays the text out in a 1000 by 1000 box, so the result reflects at most
             ' that width.
-            layoutRect = New RectangleF(0.0F, 0.0F, 1000.0F, 1000.0F)
+            Dim layoutRect As New RectangleF(0.0F, 0.0F, 1000.0F, 1000.0F)
             Dim ranges As CharacterRange() = New CharacterRange() {New CharacterRange(0, text.Length)}
-            Dim regions As Region() = New Region(0) {}
+            Dim regions As Region()
             format.SetMeasurableCharacterRanges(ranges)
             regions = g.MeasureCharacterRanges(text, font, layoutRect, format)
             layoutRect = regions(0).GetBounds(g)
