@@ -1,7 +1,7 @@
 Imports Syncfusion.Windows.Forms.Grid
 Imports wizDeepClickEditor.ButtonEditCell
 
-' Job 7: the ButtonEditCell (model, style properties, renderer, button) on a grid cell.
+' The ButtonEditCell (model, style properties, renderer, button) on a grid cell.
 Public Class ButtonEditCellTests
 
     Private Class TestGrid

@@ -4,7 +4,7 @@ Imports O2S.Components.PDFView4NET.Annotations
 Imports minoFen
 Imports Helpers
 
-' Jobs 8-16: templates, URL check, PDF link buttons, command auto-complete, annotation mover,
+' Templates, URL check, PDF link buttons, command auto-complete, annotation mover,
 ' history lists, search parameters, editor defaults and the related programs.
 Public Class HelpersTests
 

@@ -137,7 +137,7 @@ Public Class WidgetEditorTests
         Return info.Parameters.First(Function(p) p.Name = name).Value
     End Function
 
-    ' Job 1: the start shows the saved widget; saved values matched by name, defaults for the rest,
+    ' The start shows the saved widget; saved values matched by name, defaults for the rest,
     ' unknown names dropped; the tree is filtered by WidgetControlType; OK writes the file back.
     <Theory>
     <InlineData(WType.All, "Clock,Empty,Note")>
@@ -165,7 +165,7 @@ Public Class WidgetEditorTests
         Assert.DoesNotContain(saved.Parameters, Function(p) p.Name = "Gone")
     End Sub
 
-    ' Job 2: a click or double-click on a leaf shows the widget and locks the parameters until Apply;
+    ' A click or double-click on a leaf shows the widget and locks the parameters until Apply;
     ' a class without an icon gets the default one. Only the click turns "\n" into line breaks.
     <Theory>
     <InlineData(False, "Clock", "Shows" & vbCrLf & "the time")>
@@ -184,7 +184,7 @@ Public Class WidgetEditorTests
         Assert.NotNull(ed.picWidgetIcon.Image)
     End Sub
 
-    ' Job 3: Apply on an empty grid fills it from InitParamInfos and shows the file buttons.
+    ' Apply on an empty grid fills it from InitParamInfos and shows the file buttons.
     <Fact>
     Public Sub ApplyFillsParameterGrid()
         Dim ed As ucWidgetInfoEditor = Open(New dzWidgetInfo)
@@ -209,7 +209,7 @@ Public Class WidgetEditorTests
         Assert.Equal("...", New ButtonEditCell.ButtonEditStyleProperties(ed.gridParams(Row(ed, "Data"), 2)).ButtonEditInfo.Text)
     End Sub
 
-    ' Job 4: read back: colours as "R,G,B" with White when the text is no colour, values trimmed.
+    ' Read back: colours as "R,G,B" with White when the text is no colour, values trimmed.
     <Theory>
     <InlineData("Blue", "0,0,255")>
     <InlineData("10, 20, 30", "10,20,30")>
@@ -257,7 +257,7 @@ Public Class WidgetEditorTests
         End If
     End Sub
 
-    ' Job 5: the URL cell's "..." button, clicked on the grid, opens the file dialog (filter by
+    ' The URL cell's "..." button, clicked on the grid, opens the file dialog (filter by
     ' ParamTypeData); the file picked there is stored relative inside the contents folder, copied
     ' under Widgets\<class> after the confirmation when outside it, kept as is without a contents folder.
     <Theory>
@@ -296,7 +296,7 @@ Public Class WidgetEditorTests
         If param = "Movie" Then Assert.True(File.Exists(Path.Combine(contents, "Widgets", "Demo.Clock", "b.png")))
     End Sub
 
-    ' Job 6: the config editor button starts the widget's editor with /ContentsBasePath and only the
+    ' The config editor button starts the widget's editor with /ContentsBasePath and only the
     ' xml URL parameters longer than one character, as full paths in the contents folder.
     <Fact>
     Public Sub ConfigEditorGetsArguments()

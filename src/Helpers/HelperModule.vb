@@ -15,7 +15,7 @@ Module HelperModule
 
 #Region "Helper functions"
 
-#Region "Entity types"
+#Region "URL check"
 
     Friend Function CheckUrl(ByVal url As String) As UrlCheckResult
 
@@ -211,7 +211,7 @@ Module HelperModule
         End Try
     End Sub
 
-#Region "ADDED/MODIFIED M19H V021 REQ18"
+#Region "PDF link button targets"
 
     ''' <summary>
     ''' Every page is scanned. firstPage and lastPage limit which link targets are renumbered, not
@@ -281,7 +281,7 @@ Module HelperModule
 
 #End Region
 
-#Region "ADDED/MODIFIED M19H V021 REQ19-2"
+#Region "PDF rectangle contents"
 
     Friend Sub TrimContentsEndingIn20(ByVal document As O2S.Components.PDFView4NET.PDFDocument)
 
@@ -317,7 +317,7 @@ Module HelperModule
 
 #End Region
 
-#Region "ADDED/MODIFIED M19H V021 REQ5-2"
+#Region "Command auto-complete"
 
     Friend Sub LoadCommandAutoComplete()
 
