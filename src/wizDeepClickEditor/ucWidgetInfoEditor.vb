@@ -186,7 +186,7 @@ Partial Class ucWidgetInfoEditor
             ' With IsLoadConfig True no default values are written here; the next call fills saved
             ' values first and defaults only for the rest.
             Me.SetWidgetInitParamInfos(oWidgetClass.InitParamInfos, True)
-            Me.SetWidgetInitParamsFromControl(widgetInfo.Parameters, oWidgetClass.InitParamInfos)
+            Me.SetWidgetInitParamsToControl(widgetInfo.Parameters, oWidgetClass.InitParamInfos)
         Else
             ' The class is not installed, so saved parameters are shown as plain rows with no
             ' type-specific editors.
@@ -212,10 +212,10 @@ Partial Class ucWidgetInfoEditor
     ''' <summary>
     ''' 把小工具信息的参数值设置到控件，没有设置的参数使用默认值
     ''' </summary>
-    ''' <param name="c"></param>
+    ''' <param name="parameters"></param>
     ''' <param name="initParamInfos"></param>
     ''' <remarks></remarks>
-    Private Sub SetWidgetInitParamsFromControl(ByVal c As ParameterCollection, ByVal initParamInfos As List(Of InitParamInfo))
+    Private Sub SetWidgetInitParamsToControl(ByVal parameters As ParameterCollection, ByVal initParamInfos As List(Of InitParamInfo))
         Dim paramName As String = ""
         Dim initParam As InitParamInfo
         Dim oParam As Parameter = Nothing
@@ -227,7 +227,7 @@ Partial Class ucWidgetInfoEditor
             ' Saved values are matched by the parameter name kept in column 1's Tag, not by
             ' position; saved parameters the class no longer defines are not shown, and with
             ' duplicate names the first one wins.
-            oParam = (From p In c Where p.Name = paramName Select p).FirstOrDefault
+            oParam = (From p In parameters Where p.Name = paramName Select p).FirstOrDefault
             If oParam IsNot Nothing Then
                 gridParams(i + 1, 2).Text = oParam.Value
             Else
